@@ -56,6 +56,11 @@ Public Class AddInTests
         ide.Disconnect()
         Assert.Empty(ide.ToolsMenu.Captions())
         Assert.Empty(ide.CommandList.Items)
+
+        ' A German IDE's Tools menu is "Extras".
+        ide = Open(Kunde, 1031)
+        Assert.Equal({"Extras"}, ide.MenuBar.Captions())
+        Assert.Equal({"Konstruktor erstellen", "Properties erstellen"}, ide.ToolsMenu.Captions())
     End Sub
 
     <Fact>
