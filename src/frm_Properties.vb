@@ -84,7 +84,7 @@ Public Class frm_Properties
             Case "integer"
                 InitialisationsWert = "0"
             Case "decimal"
-                InitialisationsWert = "0R"
+                InitialisationsWert = "0D"
             Case "single"
                 InitialisationsWert = "0F"
             Case "boolean"
