@@ -42,12 +42,12 @@ Public Class PropertyErsteller
         End If
 
         Dim objTextSelection As TextSelection
-        Dim objNewPoint As VirtualPoint
+        Dim objNewPoint As EditPoint
         Dim objFrmProperties As frm_Properties
         Dim iTopLine As Integer
 
         objTextSelection = App.ActiveDocument.Selection
-        objNewPoint = objTextSelection.ActivePoint
+        objNewPoint = objTextSelection.ActivePoint.CreateEditPoint()
 
         'Bis zum Klassenende spulen
         If Not objTextSelection.FindText("End Class", vsFindOptions.vsFindOptionsNone) Then

@@ -25,7 +25,7 @@ Public Class AddInTests
     ''' <summary>
     ''' Fills the dialog once it is open and clicks OK, or Abbrechen when no name is given.
     ''' </summary>
-    Private Shared Sub Answer(name As String, Optional check As String = Nothing)
+    Private Shared Sub Answer(name As String, Optional check As String = Nothing, Optional typ As String = "Integer")
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
@@ -33,7 +33,7 @@ Public Class AddInTests
                     If TypeOf form Is Props.frm_Properties Then
                         timer.Stop()
                         form.Controls("TextBoxProperty").Text = name
-                        form.Controls("ComboBoxTyp").Text = "Integer"
+                        form.Controls("ComboBoxTyp").Text = typ
                         If check IsNot Nothing Then CType(form.Controls(check), CheckBox).Checked = True
                         CType(form.Controls(If(name = "", "ButtonAbbrechen", "ButtonOK")), Button).PerformClick()
                         Exit For
@@ -90,6 +90,15 @@ Public Class AddInTests
         Assert.Equal(Kunde.Replace("End Class", "Private m_Count As Integer = 0" & vbLf &
             "ReadOnly Property Count() As Integer" & vbLf & "Get" & vbLf & "Return  m_Count" & vbLf & "End Get" & vbLf &
             "End Property" & vbLf & vbLf & "End Class"), Text(ide))
+
+        ' With a second class below, the property still goes into the class holding the caret.
+        Const Auftrag = vbLf & "Public Class Auftrag" & vbLf & "End Class"
+        ide = Open(Kunde & Auftrag)
+        Answer("Betrag", "CheckBoxReadOnly", "Decimal")
+        ide.Click("Properties erstellen")
+        Assert.Equal(Kunde.Replace("End Class", "Private m_Betrag As Decimal = 0D" & vbLf &
+            "ReadOnly Property Betrag() As Decimal" & vbLf & "Get" & vbLf & "Return  m_Betrag" & vbLf & "End Get" & vbLf &
+            "End Property" & vbLf & vbLf & "End Class") & Auftrag, Text(ide))
 
         ide = Open(Kunde)
         Answer("")

@@ -2,7 +2,8 @@
 ' with the editor's own typing behaviour. Lines and columns are 1-based.
 Public Class EditorSelection
     ReadOnly Lines As List(Of String)
-    Dim AnchorLine, AnchorCol, CaretLine, CaretCol As Integer
+    Dim AnchorLine, AnchorCol As Integer
+    Friend CaretLine, CaretCol As Integer
 
     ' A line that opens a block: modifiers (group 1), then the block's keyword (group 3).
     Shared ReadOnly Opener As New Regex("^((Public|Private|Friend|Protected|Shared|Partial|Overrides|Overridable|Overloads|Default|ReadOnly|WriteOnly)\s+)*(Class|Module|Sub|Function|Property|Get|Set)\b", RegexOptions.IgnoreCase)
@@ -54,7 +55,7 @@ Public Class EditorSelection
 
     Public ReadOnly Property ActivePoint As VirtualPoint
         Get
-            Return Proxy.Wrap(Of VirtualPoint)(New EditorPoint With {.Line = CaretLine, .LineCharOffset = CaretCol})
+            Return Proxy.Wrap(Of VirtualPoint)(New EditorPoint With {.Selection = Me})
         End Get
     End Property
 
@@ -185,9 +186,28 @@ Public Class EditorSelection
     End Sub
 End Class
 
+''' <summary>
+''' The selection's active point is live: it follows the caret. An edit point made from it stays put.
+''' </summary>
 Public Class EditorPoint
-    Public Property Line As Integer
-    Public Property LineCharOffset As Integer
+    Public Selection As EditorSelection
+    Dim FixedLine, FixedCol As Integer
+
+    Public ReadOnly Property Line As Integer
+        Get
+            Return If(Selection Is Nothing, FixedLine, Selection.CaretLine)
+        End Get
+    End Property
+
+    Public ReadOnly Property LineCharOffset As Integer
+        Get
+            Return If(Selection Is Nothing, FixedCol, Selection.CaretCol)
+        End Get
+    End Property
+
+    Public Function CreateEditPoint() As EditPoint
+        Return Proxy.Wrap(Of EditPoint)(New EditorPoint With {.FixedLine = Line, .FixedCol = LineCharOffset})
+    End Function
 
     ' There is no code model: no code element contains a point.
     Public ReadOnly Property CodeElement(Scope As vsCMElement) As CodeElement
