@@ -84,14 +84,7 @@ Public Class AddInTests
             " Property Count() As Integer" & vbLf & "Get" & vbLf & "Return  m_Count" & vbLf & "End Get" & vbLf &
             "Set(value As Integer)" & vbLf & "m_Count = value" & vbLf & "End Set" & vbLf & "End Property" & vbLf & vbLf & "End Class"), Text(ide))
 
-        ide = Open(Kunde)
-        Answer("Count", "CheckBoxReadOnly")
-        ide.Click("Properties erstellen")
-        Assert.Equal(Kunde.Replace("End Class", "Private m_Count As Integer = 0" & vbLf &
-            "ReadOnly Property Count() As Integer" & vbLf & "Get" & vbLf & "Return  m_Count" & vbLf & "End Get" & vbLf &
-            "End Property" & vbLf & vbLf & "End Class"), Text(ide))
-
-        ' With a second class below, the property still goes into the class holding the caret.
+        ' ReadOnly; with a second class below, the property still goes into the class holding the caret.
         Const Auftrag = vbLf & "Public Class Auftrag" & vbLf & "End Class"
         ide = Open(Kunde & Auftrag)
         Answer("Betrag", "CheckBoxReadOnly", "Decimal")
