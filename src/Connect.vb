@@ -72,8 +72,8 @@ Public Class Connect
                                         True, _
                                         59, _
                                         Nothing, _
-                                        3, _
-                                        2, _
+                                        vsCommandStatus.vsCommandStatusSupported + vsCommandStatus.vsCommandStatusEnabled, _
+                                        vsCommandStyle.vsCommandStyleText, _
                                         vsCommandControlType.vsCommandControlTypeButton)
                 End If
 
@@ -101,8 +101,8 @@ Public Class Connect
                                         True, _
                                         59, _
                                         Nothing, _
-                                        3, _
-                                        2, _
+                                        vsCommandStatus.vsCommandStatusSupported + vsCommandStatus.vsCommandStatusEnabled, _
+                                        vsCommandStyle.vsCommandStyleText, _
                                         vsCommandControlType.vsCommandControlTypeButton)
                 End If
 
