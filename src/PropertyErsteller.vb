@@ -112,7 +112,7 @@ Public Class PropertyErsteller
 
         Dim objTextSelection As TextSelection
         Dim objVirtualPoint As VirtualPoint
-        Dim objIsPublicClass As Boolean
+        Dim bAsGefunden As Boolean
         Dim m_Name As String
         Dim strKey, strSub, strParams, strBody As String
 
@@ -142,7 +142,7 @@ Public Class PropertyErsteller
 
         Dim dictVariables As New Dictionary(Of String, String)
         m_Name = ""
-        objIsPublicClass = False
+        bAsGefunden = False
         Dim variable As String
         Dim strPart As String = ""
         Dim Teile() As String
@@ -169,14 +169,14 @@ Public Class PropertyErsteller
                 ' "As", so the last "m_" name before "As" wins.
                 If strPart.StartsWith("m_") Then
                     m_Name = strPart
-                    objIsPublicClass = False
+                    bAsGefunden = False
                     Continue For
                 End If
 
                 ' "As" only arms the pending name; the next non-empty part is taken as its
                 ' type, so "Private m_Id As Integer" maps m_Id to Integer.
                 If strPart = "As" Then
-                    objIsPublicClass = True
+                    bAsGefunden = True
                     Continue For
                 End If
 
@@ -184,16 +184,16 @@ Public Class PropertyErsteller
                 If m_Name = "" Then
                     'Teil verwerfen
                     m_Name = ""
-                    objIsPublicClass = False
+                    bAsGefunden = False
                     Continue For
                 End If
 
                 ' A name not directly followed by "As" is discarded, so the part after it is
                 ' not taken as a type.
-                If Not objIsPublicClass Then
+                If Not bAsGefunden Then
                     'Teil verwerfen
                     m_Name = ""
-                    objIsPublicClass = False
+                    bAsGefunden = False
                     Continue For
                 End If
 
@@ -203,7 +203,7 @@ Public Class PropertyErsteller
                 End If
 
                 m_Name = ""
-                objIsPublicClass = False
+                bAsGefunden = False
 
             Next
 
