@@ -113,7 +113,7 @@ Public Class PropertyErsteller
         Dim objTextSelection As TextSelection
         Dim objVirtualPoint As VirtualPoint
         Dim bAsGefunden As Boolean
-        Dim m_Name As String
+        Dim strName As String
         Dim strKey, strSub, strParams, strBody As String
 
 
@@ -141,7 +141,7 @@ Public Class PropertyErsteller
         'und erstelle ein KeyValue List als Collection der Variablen.
 
         Dim dictVariables As New Dictionary(Of String, String)
-        m_Name = ""
+        strName = ""
         bAsGefunden = False
         Dim variable As String
         Dim strPart As String = ""
@@ -168,7 +168,7 @@ Public Class PropertyErsteller
                 ' A part starting with "m_" becomes the pending name and discards any earlier
                 ' "As", so the last "m_" name before "As" wins.
                 If strPart.StartsWith("m_") Then
-                    m_Name = strPart
+                    strName = strPart
                     bAsGefunden = False
                     Continue For
                 End If
@@ -181,9 +181,9 @@ Public Class PropertyErsteller
                 End If
 
                 ' A part with no pending name is dropped, e.g. "Private" or "Dim".
-                If m_Name = "" Then
+                If strName = "" Then
                     'Teil verwerfen
-                    m_Name = ""
+                    strName = ""
                     bAsGefunden = False
                     Continue For
                 End If
@@ -192,17 +192,17 @@ Public Class PropertyErsteller
                 ' not taken as a type.
                 If Not bAsGefunden Then
                     'Teil verwerfen
-                    m_Name = ""
+                    strName = ""
                     bAsGefunden = False
                     Continue For
                 End If
 
                 ' For duplicate names the first type found is kept.
-                If Not dictVariables.ContainsKey(m_Name) Then
-                    dictVariables.Add(m_Name, strPart)
+                If Not dictVariables.ContainsKey(strName) Then
+                    dictVariables.Add(strName, strPart)
                 End If
 
-                m_Name = ""
+                strName = ""
                 bAsGefunden = False
 
             Next
