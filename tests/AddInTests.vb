@@ -10,8 +10,8 @@ Public Class AddInTests
 
     Const Kunde = "Public Class Kunde" & vbLf & "    Private m_Id As Integer = 0" & vbLf & "End Class"
 
-    Private Shared Function Open(text As String, Optional localeID As Integer = 1033, Optional extension As String = ".vb") As Ide
-        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & extension)
+    Private Shared Function Open(text As String, Optional localeID As Integer = 1033) As Ide
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".vb")
         IO.File.WriteAllText(path, text)
         Dim ide As New Ide(path, 2, localeID)
         ide.Connect(AppDomain.CurrentDomain.BaseDirectory)
